@@ -28,6 +28,8 @@ Module Module1
             ' One total across all local queues, or 0 when nothing is waiting.
             sw.WriteLine(queryCollection.Count)
             sw.Close()
+            queryCollection.Dispose()
+            searcher.Dispose()
 
 
         Catch ex As Exception

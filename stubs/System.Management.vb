@@ -12,6 +12,7 @@ Namespace Global.System.Management
     End Class
 
     Public Class ManagementObjectSearcher
+        Inherits Global.System.ComponentModel.Component
 
         Public Sub New(query As ObjectQuery)
         End Sub
@@ -23,11 +24,16 @@ Namespace Global.System.Management
     End Class
 
     Public Class ManagementObjectCollection
+        Implements IDisposable
 
         Public ReadOnly Property Count As Integer
 
         Friend Sub New(count As Integer)
             Me.Count = count
+        End Sub
+
+        ''' <summary>Holds only the count, so there is nothing to release.</summary>
+        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
 
     End Class
