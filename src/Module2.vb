@@ -37,7 +37,7 @@ Module Module2
             For Each entry As KeyValuePair(Of String, Integer) In jobCount
                 ' One "name=count" line per printer that has jobs; idle printers and empty queues
                 ' write nothing.
-                sw.WriteLine("{0}={1}", entry.Key, entry.Value.ToString())
+                sw.WriteLine("{0}={1}", entry.Key, entry.Value)
             Next
             sw.Close()
 
